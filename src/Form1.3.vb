@@ -109,9 +109,9 @@ Partial Public Class Form1
                     Case "-halfline"
                         allow_05 = Val(t_get_val(i))
                         If allow_05 = 0 Then
-                            CheckBox2.Checked = False
+                            CheckBox4.Checked = False
                         Else
-                            CheckBox2.Checked = True
+                            CheckBox4.Checked = True
                         End If
                         log1write("パラメータ：halfline=" & allow_05)
 

@@ -97,6 +97,8 @@ Module モジュール_共通変数
     Public do_cmdline As Integer = 0
     Public Copy2SourceFolder As Integer = 0
     Public DeleteSourceTxt As Integer = 0
+    Public make_chapter As Integer = 0      '出力ファイル 一の位 0:assのみ 1:ass&chapter 2:chapterのみ 十の位 1:NicoJKフォルダにass
+    Public chapter_bufsec As Integer = 2    'chapterの各ポイントを何秒早めるか
 
     Public Structure resusortstructure
         Implements System.IComparable

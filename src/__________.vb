@@ -14,7 +14,7 @@ Module モジュール_フォント
                 real_kaigyou_multiby = Convert.ToDouble(Form1.TextBoxYMB2.Text.ToString)
                 font_between_row = CInt(Val(Form1.TextBoxYKP.Text.ToString))
                 font_outline = CInt(Val(Form1.TextBoxOutline.Text.ToString))
-                font_shadow = CInt(Val(Form1.TextBoxOutline.Text.ToString))
+                font_shadow = CInt(Val(Form1.TextBoxShadow.Text.ToString))
             Catch ex As Exception
                 ' Values parsed before the failing box stay set; the rest keep their earlier
                 ' values.

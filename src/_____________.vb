@@ -25,6 +25,7 @@ Module モジュール_マルチスレッド
                              moviefilename)
         Else
             log1write("解像度指定が不正です")
+            cmd_multi_now = 99
         End If
     End Sub
 

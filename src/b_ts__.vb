@@ -257,7 +257,7 @@ Module モジュール_ts解析
             i1 = 1
             If flag_error = 0 Then
                 x_dt_start = CDate("2037/12/31")
-                fs.Seek(0, System.IO.SeekOrigin.End)
+                fs.Seek(188, System.IO.SeekOrigin.End)
                 Do While i1 < n
                     Try
                         ' Going back two packets and reading one forward is a net step of one
