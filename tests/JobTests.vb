@@ -12,7 +12,8 @@ Public Class JobTests
         File.AppendAllText(Path.Combine(dir, "NicoConvAss.ini"), "NicoJK_path = " & dir & vbCrLf, sjis)
         File.WriteAllText(Path.Combine(dir, "form_status.txt"), "TextBoxDelay = 1.5" & vbCrLf & "ComboBoxAss2Chapter = 2 chapterのみ" & vbCrLf, sjis)
 
-        close_window(start_program(dir, ""))
+        Dim p As Process = start_program(dir, "")
+        close_window(p, find_window())
 
         Dim log As String = File.ReadAllText(Path.Combine(dir, "NicoConvAss.log"), sjis)
         Assert.Contains("NicoJKログフォルダとして" & dir & "をセットしました", log)
@@ -21,6 +22,26 @@ Public Class JobTests
         Assert.Contains("TextBoxDelay = 1.5" & vbCrLf, status)
         Assert.Contains("ComboBoxAss2Chapter = 2 chapterのみ" & vbCrLf, status)
         Assert.Contains("TextBoxExt = .ass" & vbCrLf, status)
+    End Sub
+
+    <Fact>
+    Public Sub 字幕表示テストは設定どおりのTEST_assと黒いTEST_jpgを作り再生ソフトで開く()
+        Dim dir As String = program_folder()
+        Dim vlc As String = Path.Combine(Path.GetDirectoryName(start_program_path()), "vlc.exe")
+        File.WriteAllText(Path.Combine(dir, "form_status.txt"), "TextBoxVwidth = 1440" & vbCrLf & "TextBoxVheight = 1080" & vbCrLf &
+                          "TextBoxOutline = 1" & vbCrLf & "TextBoxShadow = 5" & vbCrLf & "TextBoxVLC = " & vlc & vbCrLf, sjis)
+        Dim p As Process = start_program(dir, "")
+        Dim window As Long = find_window()
+
+        click(window, 600, 300)     ' Button12 右側の設定欄を開く
+        click(window, 691, 256)     ' Button1 字幕表示テスト
+        close_window(p, window)
+
+        Assert.Contains("TEST.jpg: TEST.ass Dialogue " & dialogues(Path.Combine(dir, "TEST.ass")).Length, p.StandardOutput.ReadToEnd())
+        Assert.Contains("Style: white,MS PGothic,28,&H00FFFFFF,&H00FFFFFF,&H00000000,&H00000000,-1,0,0,0,200,200,0,0.00,1,1,5,", File.ReadAllText(Path.Combine(dir, "TEST.ass")))
+        Using jpg As New Drawing.Bitmap(Path.Combine(dir, "TEST.jpg"))
+            Assert.Equal(New Drawing.Size(1440, 1080), jpg.Size)
+        End Using
     End Sub
 
     <Fact>

@@ -18,18 +18,6 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Public Sub 字幕表示テストのシャドウはシャドウ欄から読む()
-        Dim f As NicoConvAss.Form1 = NicoConvAss.My.MyProject.Forms.Form1
-        f.TextBoxOutline.Text = "1"
-        f.TextBoxShadow.Text = "5"
-        v_width = 1440 : v_height = 1080
-
-        Assert.Equal(1, set_font_by_resolution(1))
-        Assert.Equal(1, font_outline)
-        Assert.Equal(5, font_shadow)
-    End Sub
-
-    <Fact>
     Public Sub 解像度の片方だけの指定は断って待ちを終わらせる()
         v_width = 1440 : v_height = 0
         cmd_multi_now = 100

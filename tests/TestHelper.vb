@@ -20,15 +20,20 @@ Module モジュール_テスト共通
     ''' READMEの起動コマンド stubs/start でそのフォルダのプログラムを起動する
     ''' </summary>
     Function start_program(dir As String, args As String, Optional logs As String = "") As Process
+        Dim psi As New ProcessStartInfo(start_program_path(), args)
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        psi.EnvironmentVariables("NICOCONVASS_DIR") = dir
+        If logs.Length > 0 Then psi.EnvironmentVariables("JKCOMMENTGETTER_LOGS") = logs
+        Return Process.Start(psi)
+    End Function
+
+    Function start_program_path() As String
         Dim root As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(root, "stubs", "start"))
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
         Loop
-        Dim psi As New ProcessStartInfo(Path.Combine(root, "stubs", "start"), args)
-        psi.UseShellExecute = False
-        psi.EnvironmentVariables("NICOCONVASS_DIR") = dir
-        If logs.Length > 0 Then psi.EnvironmentVariables("JKCOMMENTGETTER_LOGS") = logs
-        Return Process.Start(psi)
+        Return Path.Combine(root, "stubs", "start")
     End Function
 
     ''' <summary>
@@ -97,12 +102,27 @@ Module モジュール_テスト共通
     Private Declare Function XCloseDisplay Lib "libX11.so.6" (display As IntPtr) As Integer
 
     ''' <summary>
-    ''' ウィンドウが開くのを待ち、閉じるボタンと同じWM_DELETE_WINDOWを送る
+    ''' ウィンドウが開くのを待ってそのIDを返す
     ''' </summary>
-    Sub close_window(p As Process)
+    Function find_window() As Long
         Dim search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --onlyvisible --name ^NicoConvAss$") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim window As Long = Val(search.StandardOutput.ReadLine())
         Threading.Thread.Sleep(1000)
+        Return window
+    End Function
+
+    ''' <summary>
+    ''' ウィンドウ内の座標(デザイナーの位置)をクリックする
+    ''' </summary>
+    Sub click(window As Long, x As Integer, y As Integer)
+        Process.Start(New ProcessStartInfo("xdotool", "mousemove --window " & window & " " & x & " " & y & " click 1") With {.UseShellExecute = False}).WaitForExit()
+        Threading.Thread.Sleep(500)
+    End Sub
+
+    ''' <summary>
+    ''' 閉じるボタンと同じWM_DELETE_WINDOWを送り、プログラムの終了を待つ
+    ''' </summary>
+    Sub close_window(p As Process, window As Long)
         Dim d As IntPtr = XOpenDisplay(IntPtr.Zero)
         Dim ev As New XClientMessageEvent With {.type = 33, .window = New IntPtr(window), .format = 32, .data = New IntPtr(28) {}}
         ev.message_type = XInternAtom(d, "WM_PROTOCOLS", 0)
