@@ -48,10 +48,7 @@ Module モジュール_チャプター
         For i As Integer = 0 To points.Count - 1
             Dim point As Integer = points(i)
             Dim name As String = honbun(byou.FindIndex(Function(b) b >= point))
-            Dim p As Integer = name.IndexOf("{\move")
-            If p >= 0 AndAlso name.IndexOf("}", p) > p Then
-                name = name.Remove(p, name.IndexOf("}", p) - p + 1)
-            End If
+            name = name.Replace("{\move" & Instr_pickup(name, "{\move", "}", 0) & "}", "")
             Dim s As Integer = point
             If i > 0 Then
                 s = Math.Max(s - chapter_bufsec, 0)
