@@ -590,6 +590,7 @@ Partial Public Class Form1
         Catch ex As Exception
             log1write("【エラー】" & ex.Message)
         End Try
+        F_set_ppath4program()
     End Sub
 
     Private Sub Button12_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button12.Click

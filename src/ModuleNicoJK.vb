@@ -225,6 +225,7 @@ Module モジュール_ニコニコ実況コメント取得
             log1write("iniに記載されたrubyコマンドを確認してください[B]")
             If do_cmdline = 0 Then MsgBox("iniに記載されたrubyコマンドを確認してください[B]")
         End Try
+        F_set_ppath4program()
 
         ' Anything printed before the XML declaration is dropped. Output without a declaration is
         ' returned unchanged.

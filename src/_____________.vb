@@ -941,10 +941,10 @@ Module モジュール_マルチスレッド
                 If ext = ".xml" Or ext = ".txt" Then
                     Dim filepath As String = ""
                     Dim filename As String = ""
-                    dotpos = moviefilename.LastIndexOf("\")
+                    dotpos = Math.Max(moviefilename.LastIndexOf("\"), moviefilename.LastIndexOf("/"))
                     If dotpos >= 0 Then
                         filepath = moviefilename.Substring(0, dotpos)
-                        filename = moviefilename.Substring(dotpos).Replace("\", "")
+                        filename = moviefilename.Substring(dotpos + 1)
                     Else
                         filepath = ""
                         filename = moviefilename
@@ -973,10 +973,10 @@ Module モジュール_マルチスレッド
                 makeassfilename = moviefilename
                 makeassfilepath = System.IO.Path.GetDirectoryName(moviefilename)
 
-                ' A WriteFilename containing "\\" or ":\" is used as given. Otherwise it goes in
-                ' the output folder.
+                ' A WriteFilename containing "\\" or ":\", or starting with "/", is used as given.
+                ' Otherwise it goes in the output folder.
                 If WriteFilename.Length > 0 Then
-                    If WriteFilename.IndexOf("\\") >= 0 Or WriteFilename.IndexOf(":\") >= 0 Then
+                    If WriteFilename.IndexOf("\\") >= 0 Or WriteFilename.IndexOf(":\") >= 0 Or WriteFilename.StartsWith("/") Then
                         '指定された場所へ・・
                         makeassfilename = WriteFilename
                     ElseIf makeassfilepath.Length > 0 Then

@@ -19,12 +19,13 @@ Module モジュール_テスト共通
     ''' <summary>
     ''' READMEの起動コマンド stubs/start でそのフォルダのプログラムを起動する
     ''' </summary>
-    Function start_program(dir As String, args As String, Optional logs As String = "") As Process
+    Function start_program(dir As String, args As String, Optional logs As String = "", Optional home As String = "") As Process
         Dim psi As New ProcessStartInfo(start_program_path(), args)
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         psi.EnvironmentVariables("NICOCONVASS_DIR") = dir
         If logs.Length > 0 Then psi.EnvironmentVariables("JKCOMMENTGETTER_LOGS") = logs
+        If home.Length > 0 Then psi.EnvironmentVariables("HOME") = home
         Return Process.Start(psi)
     End Function
 
@@ -34,6 +35,21 @@ Module モジュール_テスト共通
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
         Loop
         Return Path.Combine(root, "stubs", "start")
+    End Function
+
+    ''' <summary>
+    ''' stubs/startで開いた画面をactionで操作し、閉じるボタンで閉じる。失敗したときも画面を次のテストに残さない
+    ''' </summary>
+    Function use_window(dir As String, args As String, Optional action As Action(Of Long) = Nothing, Optional home As String = "") As Process
+        Dim p As Process = start_program(dir, args, home:=home)
+        Try
+            Dim window As Long = find_window()
+            If action IsNot Nothing Then action(window)
+            close_window(p, window)
+        Finally
+            If Not p.HasExited Then p.Kill()
+        End Try
+        Return p
     End Function
 
     ''' <summary>
@@ -102,21 +118,73 @@ Module モジュール_テスト共通
     Private Declare Function XCloseDisplay Lib "libX11.so.6" (display As IntPtr) As Integer
 
     ''' <summary>
-    ''' ウィンドウが開くのを待ってそのIDを返す
+    ''' 名前の一致するウィンドウ(既定はプログラムの画面)が開くのを待ってそのIDを返す
     ''' </summary>
-    Function find_window() As Long
-        Dim search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --onlyvisible --name ^NicoConvAss$") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+    Function find_window(Optional name As String = "NicoConvAss") As Long
+        Dim search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --onlyvisible --name ""^" & name & "$""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim window As Long = Val(search.StandardOutput.ReadLine())
         Threading.Thread.Sleep(1000)
         Return window
     End Function
 
     ''' <summary>
+    ''' コマンドを実行して終わるのを待ち、標準出力を返す
+    ''' </summary>
+    Function run_tool(file As String, args As String) As String
+        Dim psi As New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Encoding.UTF8}
+        psi.EnvironmentVariables("LC_ALL") = "C.UTF-8"
+        Dim p As Process = Process.Start(psi)
+        Dim out As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Threading.Thread.Sleep(300)
+        Return out
+    End Function
+
+    ''' <summary>
     ''' ウィンドウ内の座標(デザイナーの位置)をクリックする
     ''' </summary>
     Sub click(window As Long, x As Integer, y As Integer)
-        Process.Start(New ProcessStartInfo("xdotool", "mousemove --window " & window & " " & x & " " & y & " click 1") With {.UseShellExecute = False}).WaitForExit()
-        Threading.Thread.Sleep(500)
+        run_tool("xdotool", "mousemove --window " & window & " " & x & " " & y & " click 1")
+        Threading.Thread.Sleep(200)
+    End Sub
+
+    ''' <summary>
+    ''' 名前(コントロールのText)が一致するウィンドウが現れるのを待ち、その中央をクリックする
+    ''' </summary>
+    Sub click_named(name As String)
+        For i As Integer = 1 To 20
+            Dim m As Match = Regex.Match(run_tool("xwininfo", "-root -tree"), """" & Regex.Escape(name) & """: \(\)\s+(\d+)x(\d+)\+-?\d+\+-?\d+\s+\+(\d+)\+(\d+)")
+            If m.Success Then
+                run_tool("xdotool", "mousemove " & (Val(m.Groups(3).Value) + Val(m.Groups(1).Value) \ 2) & " " & (Val(m.Groups(4).Value) + Val(m.Groups(2).Value) \ 2) & " click 1")
+                Return
+            End If
+        Next
+        Assert.Fail(name & "が現れませんでした")
+    End Sub
+
+    ''' <summary>
+    ''' ラベルやボタンのTextを、デザイナーの位置にあるXウィンドウの名前から読む
+    ''' </summary>
+    Function control_text(window As Long, x As Integer, y As Integer) As String
+        Return Regex.Match(run_tool("xwininfo", "-tree -id " & window), """(.*)"": \(\)\s+\d+x\d+\+" & x & "\+" & y & "\s").Groups(1).Value
+    End Function
+
+    ''' <summary>
+    ''' テキストボックスをクリックして全文をクリップボードにコピーし、その文字列を返す
+    ''' </summary>
+    Function box_text(window As Long, x As Integer, y As Integer) As String
+        click(window, x, y)
+        run_tool("xdotool", "key End shift+Home ctrl+c")
+        Return run_tool("xclip", "-o -selection clipboard")
+    End Function
+
+    ''' <summary>
+    ''' テキストボックスの文字列を打ち替える
+    ''' </summary>
+    Sub type_text(window As Long, x As Integer, y As Integer, text As String)
+        click(window, x, y)
+        run_tool("xdotool", "key End shift+Home BackSpace")
+        run_tool("xdotool", "type """ & text & """")
     End Sub
 
     ''' <summary>
