@@ -586,6 +586,7 @@ Partial Public Class Form1
                 psi.Arguments = "/d"
                 Dim proc As Process = Process.Start(psi)
                 proc.WaitForExit()
+                proc.Close()
             End If
         Catch ex As Exception
             log1write("【エラー】" & ex.Message)
@@ -651,7 +652,7 @@ Partial Public Class Form1
         ' only while the two sources hold the same values.
         hantei1 = j_vwidth & "x" & j_vheight & "," & j_fontsize & "," & j_scaleX
         hantei2 = hantei1 & ","
-        hantei3 = hantei1 & ":" & j_scaleY
+        hantei3 = hantei1 & ":" & j_scaleY & ","
         i = 0
         target = 0
         ' A resolution of 0x0 means automatic detection; any other zero or negative value is

@@ -221,6 +221,7 @@ Module モジュール_ニコニコ実況コメント取得
 
             ' プロセスが終了するまで待機する
             p.WaitForExit()
+            p.Close()
         Catch ex As Exception
             log1write("iniに記載されたrubyコマンドを確認してください[B]")
             If do_cmdline = 0 Then MsgBox("iniに記載されたrubyコマンドを確認してください[B]")
@@ -306,7 +307,8 @@ foundit:
         Dim files() As String
         Dim i, n As Integer
 
-        files = System.IO.Directory.GetFiles(commentfolder, "*.txt")
+        ' A channel without its folder finds no log, so the caller goes on to JKCommentGetter.
+        If folder_exist(commentfolder) = 1 Then files = System.IO.Directory.GetFiles(commentfolder, "*.txt")
         If Not files Is Nothing Then
             For i = 0 To files.Length - 1
                 ' Each name is reduced to its leading number, e.g. "1600000000.txt" gives

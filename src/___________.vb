@@ -137,10 +137,10 @@ Module モジュール_ライブラリ
         Dim c As Integer = 0
         Dim p2 As Integer = 0
         p2 = html.IndexOf(s)
-        Do While p2 > 0
+        Do While p2 >= 0
             c += 1
             Try
-                p2 = html.IndexOf(s, p2 + 2)
+                p2 = html.IndexOf(s, p2 + s.Length)
             Catch e As Exception
                 Exit Do
             End Try

@@ -30,7 +30,12 @@ Module モジュール_マルチスレッド
     End Sub
 
     Private Sub MyCallback(ByVal ar As IAsyncResult)
-        ' Set on the worker thread whatever the outcome.
+        ' Set on the worker thread whatever the outcome. An exception of the run is logged.
+        Try
+            threadMethodDelegateInstance.EndInvoke(ar)
+        Catch ex As Exception
+            log1write("【エラー】" & ex.Message)
+        End Try
         cmd_multi_now = 99
     End Sub
 
@@ -914,6 +919,7 @@ Module モジュール_マルチスレッド
                     End If
                 End If
             Next
+            testfont.Dispose()
             ' A file with only the header is still written when no comment was placed but the
             ' channel lookup gave "jk-1".
             If Not (resusortstr Is Nothing) Or targetchannel = "jk-1" Then
@@ -965,7 +971,7 @@ Module モジュール_マルチスレッド
                         moviefilename = filename
                     End If
                 Else
-                    moviefilename = moviefilename.Replace(ext, ass_ext)
+                    moviefilename = moviefilename.Substring(0, moviefilename.Length - ext.Length) & ass_ext
                 End If
 
                 Dim makeassfilename As String
@@ -1089,10 +1095,6 @@ Module モジュール_マルチスレッド
             ElseIf str.IndexOf(" 　") >= 0 Or str.IndexOf("　 ") >= 0 Or str.IndexOf("　　　") >= 0 Or str.IndexOf("   ") >= 0 Then
                 vreturn = 1
             Else
-                Try
-                    str = StrConv(str, VbStrConv.Narrow, 0).ToLower
-                Catch ex As Exception
-                End Try
                 Dim kai_len As Integer = 0
                 Dim hiragana_max As Integer = 0
                 For i = 0 To kai.Length - 1
@@ -1100,6 +1102,10 @@ Module モジュール_マルチスレッド
                     If kai(i).Length > 0 Then
                         hiragana_max += 1
                         targetchar = kai(i).Substring(0, 1)
+                        Try
+                            targetchar = StrConv(targetchar, VbStrConv.Narrow, 0).ToLower
+                        Catch ex As Exception
+                        End Try
                         ' One byte in code page 932 means ASCII or half-width katakana.
                         targetbyte = System.Text.Encoding.GetEncoding(932).GetByteCount(targetchar)
                         If targetbyte = 1 Then

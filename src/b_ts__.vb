@@ -198,7 +198,7 @@ Module モジュール_ts解析
                                 i2 = ts(17) * 256 + ts(18)
                                 tmp_str = i2.ToString
                                 If Val(tmp_str) > 0 Then
-                                    If sid_str.IndexOf(tmp_str) < 0 Then
+                                    If (":" & sid_str & ":").IndexOf(":" & tmp_str & ":") < 0 Then
                                         sid_str = sid_str & sid_sep & tmp_str
                                         sid_sep = ":"
                                     End If
@@ -235,9 +235,9 @@ Module モジュール_ts解析
             Loop
 
             If i >= n Then
-                ' When the packet limit is hit and the PAT gave no service ID, the EIT minimum is
-                ' used and the error is cleared.
-                If sid_min = 0 And sid_min2 > 0 Then
+                ' When the packet limit is hit after a TOT and the PAT gave no service ID, the EIT
+                ' minimum is used and the error is cleared.
+                If sid_min = 0 And sid_min2 > 0 And offset_utime >= 1 Then
                     log1write("EITからサービスIDを推測しました。sid=" & sid_min2)
                     sid_min = sid_min2
                     flag_error = 0

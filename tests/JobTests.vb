@@ -146,9 +146,12 @@ Public Class JobTests
         File.WriteAllText(Path.Combine(logs, "jk101", "log.xml"), chat(T0 - 100, "184", "前") & chat(T0 + 20, "184", "BS1の") & chat(T0 + 200, "184", "後"))
         Dim ts As String = Path.Combine(dir, "bs.ts")
         write_ts(ts, 101, New DateTime(2013, 11, 15, 21, 0, 0), 60)
+        ' NicoJKログフォルダにjk101のフォルダが無ければJKCommentGetterで取得する
+        File.AppendAllText(Path.Combine(dir, "NicoConvAss.ini"), "NicoJK_path = " & dir & vbCrLf, sjis)
 
-        Dim log As String = run_program(dir, ts, logs)
+        Dim log As String = run_program(dir, "-nicojk 1 " & ts, logs)
 
+        Assert.Contains("NicoJKログからのニコニコ実況コメント取得に失敗しました", log)
         Assert.Contains("JKCommentGetterを使用してのニコニコ実況コメント取得が完了しました", log)
         Dim d() As String = dialogues(Path.Combine(dir, "bs.ass"))
         Assert.Single(d)

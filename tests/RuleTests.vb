@@ -18,6 +18,11 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub countstrは先頭の一致と隣り合った一致も数える()
+        Assert.Equal(3, countstr(vbLf & "a" & vbLf & vbLf & "|", vbLf))
+    End Sub
+
+    <Fact>
     Public Sub 解像度の片方だけの指定は断って待ちを終わらせる()
         v_width = 1440 : v_height = 0
         cmd_multi_now = 100
