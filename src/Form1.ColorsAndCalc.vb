@@ -30,10 +30,10 @@ Partial Public Class Form1
         If result = Windows.Forms.DialogResult.Yes Then  '「はい」が選択された時
             'color2RGB.txtをTextBoxColor2=ランダム色 列挙 に
             Dim ary_file() As String
-            Dim dvd1$
-            Dim dvd2$
-            dvd1 = ""
-            dvd2 = ""
+            Dim col_list$
+            Dim col_sep$
+            col_list = ""
+            col_sep = ""
             ' If the file could not be read, the colour box is left as it was and only a log line
             ' is written.
             ary_file = file2line("color2RGB.txt", "shift_jis")
@@ -44,13 +44,13 @@ Partial Public Class Form1
                     ' Only lines with exactly two comma-separated fields add a name, taking the
                     ' first field. With no such lines the box ends up empty.
                     If ary.Length = 2 Then
-                        dvd1 &= dvd2 & trim8(ary(0))
+                        col_list &= col_sep & trim8(ary(0))
                         ' The separator is empty before the first name and a comma after it, so
                         ' the list never starts with a comma.
-                        dvd2 = ","
+                        col_sep = ","
                     End If
                 Next
-                TextBoxColor.Text = dvd1
+                TextBoxColor.Text = col_list
             Else
                 log1write("【エラー】color2RGB.txtが見つかりませんでした")
             End If
@@ -112,38 +112,37 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' ミリ秒←→日付時刻変換ボタン
+    ''' UNIX時間←→日付時刻変換ボタン
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks>set TextBoxCalc2</remarks>
     Private Sub Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button19.Click
-        'ミリ秒→日付時刻
+        'UNIX時間→日付時刻
         Try
-            Dim msec As Integer
+            Dim utime As Integer
             ' Adds 32400 s (9 h) before the conversion, and Button20 subtracts the same amount.
             ' Input 0 shows 1970/01/01 9:00:00. A result outside the Integer range ends in the
             ' error message.
-            msec = Val(TextBoxCalc1.Text.ToString) + 32400  'ミリ秒
+            utime = Val(TextBoxCalc1.Text.ToString) + 32400  'UNIX時間(秒)
             Dim dt As DateTime = New DateTime(1970, 1, 1, 0, 0, 0, 0) '1970 1/1
             ' The value is counted as seconds from 1970-01-01.
-            Dim a2 As DateTime = dt.AddSeconds(msec)                    '秒に変換
+            Dim a2 As DateTime = dt.AddSeconds(utime)                    '秒に変換
             TextBoxCalc2.Text = a2.ToShortDateString & " " & a2.ToLongTimeString
         Catch ex As Exception
             MsgBox("変換エラー")
         End Try
     End Sub
     Private Sub Button20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button20.Click
-        '日付時刻→ミリ秒
         Try
             '日付時刻→UNIX時間
             Dim dateFromUnixTime2 As Object = TextBoxCalc2.Text
             ' Text that cannot be read as a date throws and ends in the error message.
             Dim a2 As Long = DateDiff("s", #1/1/1970#, dateFromUnixTime2) - 32400
-            Dim msec As Integer
+            Dim utime As Integer
             ' A difference outside the Integer range throws here and ends in the error message.
-            msec = a2
-            TextBoxCalc1.Text = msec
+            utime = a2
+            TextBoxCalc1.Text = utime
         Catch ex As Exception
             MsgBox("変換エラー")
         End Try

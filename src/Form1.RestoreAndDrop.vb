@@ -205,7 +205,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub TextBox1_TextChanged(sender As Object, e As EventArgs) Handles TextBoxRowlimit.TextChanged
+    Private Sub TextBoxRowlimit_TextChanged(sender As Object, e As EventArgs) Handles TextBoxRowlimit.TextChanged
         ' Val never throws. It reads leading digits only, e.g. "12abc" gives 12 and "" gives 0.
         row_limit = Val(TextBoxRowlimit.Text.ToString)
     End Sub

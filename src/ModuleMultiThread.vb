@@ -231,14 +231,14 @@ Module モジュール_マルチスレッド
         Dim i As Integer
         Dim moviefilename_org As String
         Dim comments_text As String
-        Dim koca_text As String
-        Dim koca_filename As String
+        Dim asstext As String
+        Dim bangumimei As String
         Dim txt_text As String
         Dim jkcg_str As String
         Dim ext As String
         Dim dotpos As Integer
-        Dim ch_num As Integer
-        Dim jikken As Integer
+        Dim margin_prev As Integer
+        Dim margin_after As Integer
         Dim sid As Integer
         Dim starttime As DateTime
         Dim endtime As DateTime
@@ -256,8 +256,8 @@ Module モジュール_マルチスレッド
         i = 0
 
         comments_text = ""
-        koca_text = ""
-        koca_filename = ""
+        asstext = ""
+        bangumimei = ""
 
         filenamex = filepath2filename(moviefilename)
         ext = ""
@@ -325,8 +325,8 @@ Module モジュール_マルチスレッド
                     '実況コメントを取得する
                     If set_font_by_resolution(0) = 1 Then
                         jkcg_str = ""
-                        ch_num = 0
-                        jikken = 0
+                        margin_prev = 0
+                        margin_after = 0
                         If targetchannel <> "jk-1" Then
                             ' The NicoJK log is tried first when enabled and a path is set.
                             ' JKCommentGetter is used only if that gives nothing. txt_text is used
@@ -342,7 +342,7 @@ Module モジュール_マルチスレッド
 
                             If comments_text.Length = 0 Then
                                 log1write("JKCommentGetterを使用してニコニコ実況コメントを取得しています")
-                                comments_text = F_get_nicoj_comment(targetchannel.ToString, starttime, endtime, jkcg_str, ch_num, jikken)
+                                comments_text = F_get_nicoj_comment(targetchannel.ToString, starttime, endtime, jkcg_str, margin_prev, margin_after)
                                 log1write("JKCommentGetterを使用してのニコニコ実況コメント取得が完了しました")
                             End If
                         Else
@@ -372,7 +372,7 @@ Module モジュール_マルチスレッド
                     startpos = comments_text.IndexOf(":", startpos + 1)
                     If startpos > 0 Then
                         'Nicojの場合ヘッダにタイトルがある
-                        koca_filename = Trim(Instr_pickup(comments_text, " ", "[", startpos, Integer.MaxValue))
+                        bangumimei = Trim(Instr_pickup(comments_text, " ", "[", startpos, Integer.MaxValue))
                     End If
                 End If
 
@@ -572,8 +572,8 @@ Module モジュール_マルチスレッド
                 '実況コメントを取得する
                 If set_font_by_resolution(0) = 1 Then
                     jkcg_str = ""
-                    ch_num = 0
-                    jikken = 0
+                    margin_prev = 0
+                    margin_after = 0
                     If targetchannel <> "jk-1" Then
                         If NicoJK_first = 1 And NicoJK_path.Length > 0 Then
                             comments_text = F_get_nicoj_comment_NicoJKlog(moviefilename, targetchannel, starttime, endtime, txt_text)
@@ -586,7 +586,7 @@ Module モジュール_マルチスレッド
 
                         If comments_text.Length = 0 Then
                             log1write("JKCommentGetterを使用してニコニコ実況コメントを取得しています")
-                            comments_text = F_get_nicoj_comment(targetchannel.ToString, starttime, endtime, jkcg_str, ch_num, jikken)
+                            comments_text = F_get_nicoj_comment(targetchannel.ToString, starttime, endtime, jkcg_str, margin_prev, margin_after)
                             log1write("JKCommentGetterを使用してのニコニコ実況コメント取得が完了しました")
                         End If
                     Else
@@ -662,7 +662,7 @@ Module モジュール_マルチスレッド
             Dim display_col As String
             Dim mail_str() As String
             Dim col_str As String
-            Dim str_width As Integer
+            Dim comment_utime As Integer
             Dim str_width_int As Integer
             Dim row_y As Double
             Dim display_pos As String
@@ -703,13 +703,13 @@ Module モジュール_マルチスレッド
 
                 display_text = Instr_pickup(comment_row(i), ">", "<", 0, Integer.MaxValue)
                 display_col = Instr_pickup(comment_row(i), "mail=""", """", 0, Integer.MaxValue)
-                ' str_width holds the chat's date value in seconds, plus the whole-second part of
-                ' comment_delay.
-                str_width = Val(Instr_pickup(comment_row(i), "date=""", """", 0, Integer.MaxValue))
+                ' comment_utime holds the chat's date value in seconds, plus the whole-second part
+                ' of comment_delay.
+                comment_utime = Val(Instr_pickup(comment_row(i), "date=""", """", 0, Integer.MaxValue))
                 ' delay_jaku is the fractional part of comment_delay in hundredths, e.g. 2.25 adds
                 ' 2 seconds here and 25 to delay_jaku.
                 delay_jaku = Int((comment_delay - Fix(comment_delay)) * 100)
-                str_width = str_width + Fix(comment_delay)
+                comment_utime = comment_utime + Fix(comment_delay)
                 ' Rows with "abone=" are skipped by the ch < 0 test below.
                 ch = comment_row(i).IndexOf("abone=")
 
@@ -730,15 +730,15 @@ Module モジュール_マルチスレッド
 
                 display_text = display_text.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", """")
 
-                If display_text.Length > 0 And str_width > 0 And ch < 0 Then   '規定なのかそれ以外なのか知らないけどおかしな文字がある場合。
+                If display_text.Length > 0 And comment_utime > 0 And ch < 0 Then   '規定なのかそれ以外なのか知らないけどおかしな文字がある場合。
                     ' dif_utime is the lane clock. Moving forward releases lanes by the elapsed
                     ' whole seconds. A chat older than the clock is pulled up to it, e.g. clock
                     ' 100 and chat 98 place it at 100, so lanes are never freed backwards.
-                    If str_width - dif_utime > 0 Then
-                        Call row_time_progress(str_width - dif_utime)
-                        dif_utime = str_width
-                    ElseIf str_width - dif_utime < 0 Then
-                        str_width = dif_utime
+                    If comment_utime - dif_utime > 0 Then
+                        Call row_time_progress(comment_utime - dif_utime)
+                        dif_utime = comment_utime
+                    ElseIf comment_utime - dif_utime < 0 Then
+                        comment_utime = dif_utime
                     End If
 
                     mail_str = mail_kaiseki(display_col)
@@ -752,7 +752,7 @@ Module モジュール_マルチスレッド
                         Call set_random_color()
                         ' The colour index depends only on text length, time and row, so reruns
                         ' give the same colours. An empty colour list leaves nothing to index.
-                        col_str = font_colors_randomwrite((display_text.Length + str_width + i) Mod font_colors_randomwrite.Length)
+                        col_str = font_colors_randomwrite((display_text.Length + comment_utime + i) Mod font_colors_randomwrite.Length)
                     End If
 
                     '表示用文字列の決定
@@ -768,7 +768,7 @@ Module モジュール_マルチスレッド
                     sec_rnd = 0
                     ' The seed comes from the chat time, its length and the count placed so far,
                     ' so the same input always gives the same output.
-                    Dim rnd1 As New Random(Val(str_width + display_text.Length + reslastnum))
+                    Dim rnd1 As New Random(comment_utime + display_text.Length + reslastnum)
                     If random1sec = 1 Then
                         ' Jitters the horizontal start instead, by up to v_width/HowLongTime
                         ' pixels, about one second of travel, e.g. 1920/4 = 480.
@@ -785,17 +785,17 @@ Module モジュール_マルチスレッド
                             rnd_jaku = rnd_jaku + delay_jaku
                             If rnd_jaku >= 100 Then
                                 rnd_jaku -= 100
-                                str_width = str_width + 1
+                                comment_utime = comment_utime + 1
                             ElseIf rnd_jaku < 0 Then
                                 rnd_jaku = 100 + rnd_jaku
-                                str_width = str_width - 1
+                                comment_utime = comment_utime - 1
                             End If
                         End If
                     End If
 
                     ' Seconds from the recording start, clamped at 0. Example: start 1000, chat
                     ' 1065, rnd 7 and HowLongTime 4 give 0:01:05.07 to 0:01:09.07.
-                    i_real = str_width - oldend_utime
+                    i_real = comment_utime - oldend_utime
                     If i_real < 0 Then
                         i_real = 0
                     End If
@@ -932,16 +932,16 @@ Module モジュール_マルチスレッド
                     log1write("並べ替えが終了しました")
 
                     'assにセット
-                    koca_text = ""
+                    asstext = ""
                     log1write("最終処理をしています")
 
                     Dim temp2(resusortstr.Length - 1) As String
                     For i = 0 To resusortstr.Length - 1
                         temp2(i) = resusortstr(i).xml
                     Next i
-                    koca_text = String.Join("", temp2)
+                    asstext = String.Join("", temp2)
                 End If
-                koca_text = init_txtass(filenamex) & koca_text
+                asstext = init_txtass(filenamex) & asstext
                 log1write("ニコニコ実況コメントのass形式への変換が完了しました")
 
                 If ext = ".xml" Or ext = ".txt" Then
@@ -959,8 +959,8 @@ Module モジュール_マルチスレッド
                     If WriteFolder.Length > 0 Then
                         filepath = F_cut_lastyen(WriteFolder)
                     End If
-                    If WriteProgramName = 1 And koca_filename.Length > 0 Then
-                        filename = filenamefix(koca_filename) & ass_ext
+                    If WriteProgramName = 1 And bangumimei.Length > 0 Then
+                        filename = filenamefix(bangumimei) & ass_ext
                     Else
                         filename = filename.Replace(ext, ass_ext)
                     End If
@@ -996,7 +996,7 @@ Module モジュール_マルチスレッド
                 ' With units digit 2 the ASS is saved only for the TEST run, so the test output
                 ' stays visible.
                 If ch_num2 <= 1 Or (ch_num2 = 2 And makeassfilename = "TEST.ass") Then
-                    saveflg = str2file(makeassfilename, koca_text, "UTF-8")
+                    saveflg = str2file(makeassfilename, asstext, "UTF-8")
                 End If
                 If saveflg = 1 Then
                     log1write(makeassfilename & "として保存しました")
@@ -1014,7 +1014,7 @@ Module モジュール_マルチスレッド
 
                 If ch_num1 = 1 And txt_text.Length > 0 Then
                     Dim makeassfilename2 As String = txt_text.Replace(".txt", ".ass")
-                    saveflg = str2file(makeassfilename2, koca_text, "UTF-8")
+                    saveflg = str2file(makeassfilename2, asstext, "UTF-8")
                     If saveflg = 1 Then
                         log1write(makeassfilename2 & "として保存しました")
                         F_modify_filedate(makeassfilename2, endtime)
@@ -1026,8 +1026,8 @@ Module モジュール_マルチスレッド
                 ' Chapters are built from the ASS text and never for the TEST run.
                 If ch_num2 >= 1 And moviefilename_org <> "TEST.TEST" Then
                     log1write("コメントファイルからchapterファイル作成を試みます")
-                    If koca_text.Length > 0 Then
-                        F_make_chapter(moviefilename_org, "", koca_text)
+                    If asstext.Length > 0 Then
+                        F_make_chapter(moviefilename_org, "", asstext)
                     Else
                         log1write("コメントデータがありませんでした")
                     End If
@@ -1049,7 +1049,7 @@ Module モジュール_マルチスレッド
         End If
 
         ' Stays empty when no conversion ran.
-        f_TextBoxAss = koca_text
+        f_TextBoxAss = asstext
 
         Return vreturn
 
@@ -1065,7 +1065,7 @@ Module モジュール_マルチスレッド
         Dim count As Integer
         Dim vreturn As Integer
 
-        Dim porid As String
+        Dim kaigyou As String
         Dim kai As String()
         Dim targetchar As String
         Dim targetbyte As Integer
@@ -1073,20 +1073,20 @@ Module モジュール_マルチスレッド
 
         vreturn = 0
         count = 0
-        porid = ""
+        kaigyou = ""
         ' Separator priority is CRLF, then the entity pair, then &#10;, then LF.
         If str.IndexOf(vbCrLf) > 0 Then
-            porid = vbCrLf
+            kaigyou = vbCrLf
         ElseIf str.IndexOf("&#13;&#10;") > 0 Then
-            porid = "&#13;&#10;"
+            kaigyou = "&#13;&#10;"
         ElseIf str.IndexOf("&#10;") > 0 Then
-            porid = "&#10;"
+            kaigyou = "&#10;"
         ElseIf str.IndexOf(vbLf) > 0 Then
-            porid = vbLf
+            kaigyou = vbLf
         End If
 
-        If porid.Length > 0 AndAlso countstr(str, porid) >= 2 Then
-            kai = Split(str, porid)
+        If kaigyou.Length > 0 AndAlso countstr(str, kaigyou) >= 2 Then
+            kai = Split(str, kaigyou)
 
             ' Any of these line-drawing characters decides at once.
             If str.IndexOf("￣") >= 0 Or str.IndexOf("|") >= 0 Or str.IndexOf("＿") >= 0 Or str.IndexOf("／") >= 0 Or str.IndexOf("＼") >= 0 Or str.IndexOf("⊥") >= 0 Or str.IndexOf("━") >= 0 Then
@@ -1096,11 +1096,11 @@ Module モジュール_マルチスレッド
                 vreturn = 1
             Else
                 Dim kai_len As Integer = 0
-                Dim hiragana_max As Integer = 0
+                Dim line_count As Integer = 0
                 For i = 0 To kai.Length - 1
                     kai(i) = Trim(kai(i))
                     If kai(i).Length > 0 Then
-                        hiragana_max += 1
+                        line_count += 1
                         targetchar = kai(i).Substring(0, 1)
                         Try
                             targetchar = StrConv(targetchar, VbStrConv.Narrow, 0).ToLower
@@ -1118,7 +1118,7 @@ Module モジュール_マルチスレッド
                 Next i
                 ' Example: 3 lines, 2 starting with a symbol, and Int(6/3) = 2, so the text counts
                 ' as art.
-                If hiragana_max >= 3 AndAlso kai_len >= Int((hiragana_max * 2) / 3) Then
+                If line_count >= 3 AndAlso kai_len >= Int((line_count * 2) / 3) Then
                     vreturn = 1
                 End If
             End If

@@ -149,13 +149,13 @@ Module モジュール_ニコニコ実況コメント取得
             End If
         End If
 
-        Dim r_dir1_vari2 As String = ""
+        Dim workdir As String = ""
 
         If r_cmd3.Length > 0 Then
-            r_dir1_vari2 = F_cut_lastyen(F_create_working_dir(r_cmd2, myAssemblyPath))
+            workdir = F_cut_lastyen(F_create_working_dir(r_cmd2, myAssemblyPath))
             Try
-                System.IO.Directory.SetCurrentDirectory(r_dir1_vari2)
-                ps.WorkingDirectory = r_dir1_vari2
+                System.IO.Directory.SetCurrentDirectory(workdir)
+                ps.WorkingDirectory = workdir
             Catch ex As Exception
                 ' If the script folder cannot be entered, the assembly folder is used instead.
                 System.IO.Directory.SetCurrentDirectory(myAssemblyPath)
@@ -262,12 +262,9 @@ Module モジュール_ニコニコ実況コメント取得
 
     Function search_NicoJKtxt_file(fullpathfilename As String, jk_channel As String, d_start As Date, d_end As Date) As String
         Dim rtn As String = ""
-        Dim i As String
 
-        i = jk_channel
-
-        If i.Length > 0 Then
-            Dim i2 As Integer = 0
+        If jk_channel.Length > 0 Then
+            Dim search_utime As Integer = 0
             Try
                 Dim starttime2, endtime2 As Integer
                 ' Both times are shifted back 9 hours (32400 s), the same shift used for the file
@@ -278,23 +275,23 @@ Module モジュール_ニコニコ実況コメント取得
                 If starttime2 > 0 And endtime2 > starttime2 Then
                     ' A valid range searches with its midpoint, e.g. 1000..4600 gives 2800, so the
                     ' log active mid-recording is chosen.
-                    i2 = starttime2 + (endtime2 - starttime2) / 2
+                    search_utime = starttime2 + (endtime2 - starttime2) / 2
                     ' A valid range skips the file creation time fallback.
                     GoTo foundit
                 End If
 
                 If file_exist(fullpathfilename) = 1 Then
                     ' The fallback uses the recording file's creation time plus 4 minutes (240 s).
-                    i2 = time2unix(System.IO.File.GetCreationTime(fullpathfilename)) - 9 * 3600 + 4 * 60
+                    search_utime = time2unix(System.IO.File.GetCreationTime(fullpathfilename)) - 9 * 3600 + 4 * 60
                 End If
 
             Catch ex As Exception
-                i2 = 0
+                search_utime = 0
             End Try
 foundit:
             ' A value of 0 means no time could be found, so no folder is searched.
-            If i2 > 0 Then
-                rtn = search_commentfile_in_folder(NicoJK_path & "\" & i, i2)
+            If search_utime > 0 Then
+                rtn = search_commentfile_in_folder(NicoJK_path & "\" & jk_channel, search_utime)
             End If
         End If
 

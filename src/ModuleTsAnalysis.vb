@@ -30,7 +30,7 @@ Module モジュール_ts解析
 
         ' Scan limit in packets, about 56 MB of 188-byte packets from each end.
         Const n As Integer = 300000
-        Dim nothing_structure As ts_structure = Nothing
+        Dim rtn As ts_structure = Nothing
         Dim sid_pat As Integer
         Dim split_count As Integer
         Dim x_dt_start, x_dt_end As Date
@@ -58,10 +58,10 @@ Module モジュール_ts解析
         Dim secunit As Integer
         Dim flag_error As Integer
         Dim flag_errstr As String
-        Dim syod_start As Integer
+        Dim packet_kind As Integer
         Dim endian_flag As Integer
         Dim flag_payload As Integer
-        Dim flag_payload_unit_start_indicator As Integer
+        Dim flag_adaptation_field As Integer
 
         Try
             secunit = -1
@@ -98,7 +98,7 @@ Module モジュール_ts解析
                     Exit Do
                 End Try
                 'ヘッダーチェック
-                syod_start = 0
+                packet_kind = 0
                 ' Packets are read as plain 188-byte blocks from offset 0, so a file whose packets
                 ' are not aligned that way fails here with error 1.
                 If ts(0) <> Convert.ToInt32("47", 16) Then
@@ -118,11 +118,11 @@ Module モジュール_ts解析
                 ' gives "12", matching the Case labels. Larger PIDs give longer strings and match
                 ' nothing.
                 pid_str = Convert.ToString(pid, 16).PadLeft(2, "0")
-                flag_payload_unit_start_indicator = (ts(3) And Convert.ToInt32("20", 16)) / Convert.ToInt32("20", 16)
+                flag_adaptation_field = (ts(3) And Convert.ToInt32("20", 16)) / Convert.ToInt32("20", 16)
                 flag_payload = (ts(3) And Convert.ToInt32("10", 16)) / Convert.ToInt32("10", 16)
 
                 'PCR
-                If flag_payload_unit_start_indicator = 1 And offset_utime = 0 Then
+                If flag_adaptation_field = 1 And offset_utime = 0 Then
                     If (ts(5) And Convert.ToInt32("10", 16)) <> 0 Then
                         ' The 33-bit PCR base is bytes 6-9 plus the top bit of byte 10, and
                         ' 33554432 is 2^25. It ticks at 90 kHz, so 2,700,000 ticks between the
@@ -136,7 +136,7 @@ Module モジュール_ts解析
 
                 Select Case pid_str
                     Case "12"
-                        syod_start = 1
+                        packet_kind = 1
                         ' This checks for pointer field 0 and table_id 0x4E, and bytes 8-9 are the
                         ' service ID. The smallest nonzero one is kept as a fallback for the PAT
                         ' result.
@@ -148,14 +148,14 @@ Module モジュール_ts解析
                                 sid_min2 = sid_pat
                             End If
                         Else
-                            syod_start = 0
+                            packet_kind = 0
                         End If
 
                     Case "14"
                         If offset_utime <= 1 Then
                             '録画開始の時刻を模索する
                             '誤差60秒以内なら連続扱い
-                            syod_start = 2
+                            packet_kind = 2
                             x_sec = ts(8) * 256 + ts(9)
                             x_dt_start = DateAdd(DateInterval.Day, x_sec, tzero)
                             ' TOT time is BCD: the byte is printed in hex and read back as
@@ -192,7 +192,7 @@ Module モジュール_ts解析
                         'PAT
                         If split_count <= 10 Then
                             If ts(4) = 0 And (endian_flag = 1) Then
-                                syod_start = 3
+                                packet_kind = 3
                                 ' Bytes 13-16 hold the first PAT entry, and bytes 17-18 are the
                                 ' program number of the second entry. Zero values are not counted.
                                 i2 = ts(17) * 256 + ts(18)
@@ -212,7 +212,7 @@ Module モジュール_ts解析
                 End Select
                 If secunit >= 1 Then
                     endian_flag = 0
-                    If syod_start >= 2 Then
+                    If packet_kind >= 2 Then
                         For i1 = 0 To 15
                             str1 = ""
                             For i2 = 0 To 15
@@ -280,13 +280,13 @@ Module モジュール_ts解析
                         x_dt_start = CDate("1970/01/01 09:00:00")
                         pid = (ts(1) And Convert.ToInt32("1F", 16)) * 256 + ts(2)
                         pid_str = Convert.ToString(pid, 16).PadLeft(2, "0")
-                        syod_start = 0
+                        packet_kind = 0
                         Select Case pid_str
                             Case "14"
                                 If offset_utime <= 1 Then
                                     '録画開始の時刻を模索する
                                     '誤差60秒以内なら連続扱い
-                                    syod_start = 2
+                                    packet_kind = 2
                                     x_sec = ts(8) * 256 + ts(9)
                                     x_dt_start = DateAdd(DateInterval.Day, x_sec, tzero)
                                     x_dt_start = DateAdd(DateInterval.Hour, Val(Convert.ToString(ts(10), 16)), x_dt_start)
@@ -311,7 +311,7 @@ Module モジュール_ts解析
                                 End If
                         End Select
                         If secunit >= 1 Then
-                            If syod_start = 2 Then
+                            If packet_kind = 2 Then
                                 endian_flag = 0
                                 For i2 = 0 To 15
                                     str1 = ""
@@ -348,8 +348,8 @@ Module モジュール_ts解析
             ' at its default.
             If flag_errstr.Length > 0 Then
                 log1write("【エラー】" & flag_errstr & "(" & flag_error & ")")
-                nothing_structure.sid = 0
-                Return nothing_structure
+                rtn.sid = 0
+                Return rtn
             End If
 
             ' Moves the first TOT back by the PCR time that ran before it. 8589934592 is 2^33 and
@@ -384,24 +384,24 @@ Module モジュール_ts解析
 
             ' sid_count is 2 whenever more than one service ID was listed, however many there are.
             If sid_str.IndexOf(":") > 0 Then
-                nothing_structure.sid_count = 2
+                rtn.sid_count = 2
             Else
-                nothing_structure.sid_count = 1
+                rtn.sid_count = 1
             End If
-            nothing_structure.sid = sid_min
-            nothing_structure.sid_str = sid_str
-            nothing_structure.start_time = x_dt_default
+            rtn.sid = sid_min
+            rtn.sid_str = sid_str
+            rtn.start_time = x_dt_default
             ' Both utime fields are time2unix minus 32400 seconds (nine hours).
-            nothing_structure.start_utime = time2unix(x_dt_default) - 32400
-            nothing_structure.end_time = x_dt_end
-            nothing_structure.end_utime = time2unix(x_dt_end) - 32400
-            nothing_structure.err = flag_error
-            nothing_structure.errstr = flag_errstr
+            rtn.start_utime = time2unix(x_dt_default) - 32400
+            rtn.end_time = x_dt_end
+            rtn.end_utime = time2unix(x_dt_end) - 32400
+            rtn.err = flag_error
+            rtn.errstr = flag_errstr
 
         Catch ex As Exception
             log1write("【エラー】例外エラーが発生しました。" + ex.Message)
         End Try
-        Return nothing_structure
+        Return rtn
 
     End Function
 
@@ -415,25 +415,25 @@ Module モジュール_ts解析
         Dim i1 As Integer
         Dim i2 As Integer
         Dim ts() As Byte
-        Dim x_dt_start, x_dt_end As Date
+        Dim x_dt_start, eit_start As Date
         Dim x_sec As Integer
-        Dim x_dt_default As Date
+        Dim eit_end As Date
         Dim sid_min As Integer
         Dim sid_pat As Integer
-        Dim sid_max As Integer
+        Dim eit_hour As Integer
         Dim sid_count As Integer
         Dim split_count As Integer
-        Dim sid_eit As Integer
-        Dim sid_sec As Integer
-        Dim data1x As String
+        Dim eit_minute As Integer
+        Dim eit_second As Integer
+        Dim flag_errstr As String
         Dim sid_sub As Integer
-        Dim syod_start As Integer
+        Dim flag_error As Integer
         Dim tot_count As Integer
         Dim pid As Integer
         Dim pid_v As Integer
         Dim pid_str As String
         Dim tmp_str As String
-        Dim nothing_structure As ts_structure = Nothing
+        Dim rtn As ts_structure = Nothing
         Dim fi As System.IO.FileInfo
         Dim fs As System.IO.FileStream
         Dim packet_count As Long
@@ -450,15 +450,15 @@ Module モジュール_ts解析
         ReDim ts(187)
 
         '初期化
-        syod_start = 0
-        data1x = ""
+        flag_error = 0
+        flag_errstr = ""
         tot_count = 0
         split_count = 0
         sid_count = 0
         x_dt_start = CDate("1980/01/01")
         sid_min = 0
         sid_sub = 0
-        sid_eit = 0
+        eit_minute = 0
         sid_pat = 0
         loopcount = 0
 
@@ -468,14 +468,14 @@ Module モジュール_ts解析
             Try
                 endian_flag = fs.Read(ts, 0, ts.Length)
             Catch ex As Exception
-                syod_start = 6
-                data1x = ex.Message
+                flag_error = 6
+                flag_errstr = ex.Message
                 Exit Do
             End Try
             'ヘッダーチェック
             If ts(0) <> Convert.ToInt32("47", 16) Then
-                syod_start = 1
-                data1x = "ヘッダーエラー 0x47から始まっていません"
+                flag_error = 1
+                flag_errstr = "ヘッダーエラー 0x47から始まっていません"
                 Exit Do
             End If
 
@@ -524,8 +524,8 @@ Module モジュール_ts解析
                             ElseIf F_sid2jkchannel(sid_min) Then
                                 pid_v = sid_min
                             Else
-                                syod_start = 2
-                                data1x = "サービスIDが見つかりませんでした。" & sid_min.ToString & "," & sid_sub.ToString & ")"
+                                flag_error = 2
+                                flag_errstr = "サービスIDが見つかりませんでした。" & sid_min.ToString & "," & sid_sub.ToString & ")"
                                 Exit Do
                             End If
                             ' Once more than 50 sections have been parsed, a section from any
@@ -534,33 +534,33 @@ Module モジュール_ts解析
                                 pid = ts(1 + 18) * 256 + ts(1 + 19)
                                 '開始時間
                                 x_sec = (ts(20 + 1) * 256 + ts(20 + 2))
-                                x_dt_end = DateAdd(DateInterval.Day, x_sec, tzero)
-                                x_dt_end = DateAdd(DateInterval.Hour, Val(Convert.ToString(ts(22 + 1), 16)), x_dt_end)
-                                x_dt_end = DateAdd(DateInterval.Minute, Val(Convert.ToString(ts(23 + 1), 16)), x_dt_end)
-                                x_dt_end = DateAdd(DateInterval.Second, Val(Convert.ToString(ts(24 + 1), 16)), x_dt_end)
+                                eit_start = DateAdd(DateInterval.Day, x_sec, tzero)
+                                eit_start = DateAdd(DateInterval.Hour, Val(Convert.ToString(ts(22 + 1), 16)), eit_start)
+                                eit_start = DateAdd(DateInterval.Minute, Val(Convert.ToString(ts(23 + 1), 16)), eit_start)
+                                eit_start = DateAdd(DateInterval.Second, Val(Convert.ToString(ts(24 + 1), 16)), eit_start)
                                 '録画時間
-                                sid_max = Val(Convert.ToString(ts(25 + 1), 16))
-                                sid_eit = Val(Convert.ToString(ts(26 + 1), 16))
-                                sid_sec = Val(Convert.ToString(ts(27 + 1), 16))
-                                x_dt_default = DateAdd(DateInterval.Hour, sid_max, x_dt_end)
-                                x_dt_default = DateAdd(DateInterval.Minute, sid_eit, x_dt_default)
-                                x_dt_default = DateAdd(DateInterval.Second, sid_sec, x_dt_default)
+                                eit_hour = Val(Convert.ToString(ts(25 + 1), 16))
+                                eit_minute = Val(Convert.ToString(ts(26 + 1), 16))
+                                eit_second = Val(Convert.ToString(ts(27 + 1), 16))
+                                eit_end = DateAdd(DateInterval.Hour, eit_hour, eit_start)
+                                eit_end = DateAdd(DateInterval.Minute, eit_minute, eit_end)
+                                eit_end = DateAdd(DateInterval.Second, eit_second, eit_end)
                                 ' The first TOT from the middle must lie strictly inside this
                                 ' event. The section number is not looked at, so this test is what
                                 ' picks the current event over a following one.
-                                If x_dt_start > x_dt_end And x_dt_start < x_dt_default Then
+                                If x_dt_start > eit_start And x_dt_start < eit_end Then
                                     '条件が合うので終了
-                                    nothing_structure.sid = pid_v
-                                    nothing_structure.sid_count = 1
-                                    nothing_structure.sid_str = pid_v.ToString
-                                    nothing_structure.start_time = x_dt_end
+                                    rtn.sid = pid_v
+                                    rtn.sid_count = 1
+                                    rtn.sid_str = pid_v.ToString
+                                    rtn.start_time = eit_start
                                     ' These utime fields are plain time2unix values, without the
                                     ' 32400-second shift used in F_ts2sid_all.
-                                    nothing_structure.start_utime = time2unix(x_dt_end)
-                                    nothing_structure.end_time = x_dt_default
-                                    nothing_structure.end_utime = time2unix(x_dt_default)
-                                    nothing_structure.err = 0
-                                    nothing_structure.errstr = ""
+                                    rtn.start_utime = time2unix(eit_start)
+                                    rtn.end_time = eit_end
+                                    rtn.end_utime = time2unix(eit_end)
+                                    rtn.err = 0
+                                    rtn.errstr = ""
                                     Exit Do
                                 End If
                                 sid_pat = ((ts(28 + 1) And Convert.ToInt32("7F", 16)) * 256) + ts(28 + 2)
@@ -605,30 +605,30 @@ Module モジュール_ts解析
                 If (tot_count = 0) Then atext += aquot + "tot" : aquot = ","
                 If (split_count <= 10) Then atext += aquot + "pat" : aquot = ","
                 If (tot_count > 0 And split_count > 10) Then atext += aquot + "eit" : aquot = ","
-                syod_start = 4
-                data1x = "必要なパケットが見つかりませんでした。(" + atext + ")"
+                flag_error = 4
+                flag_errstr = "必要なパケットが見つかりませんでした。(" + atext + ")"
                 Exit Do
             End If
 
             ' Examining 80 EIT sections without finding an event that contains the TOT gives error
             ' 5.
             If sid_count >= 80 Then
-                syod_start = 5
-                data1x = "番組情報が見つかりませんでした"
+                flag_error = 5
+                flag_errstr = "番組情報が見つかりませんでした"
                 Exit Do
             End If
         Loop
 
-        ' syod_start is only set on failure paths, so a match leaves err at 0.
-        If syod_start > 0 Then
-            nothing_structure.err = syod_start
-            nothing_structure.errstr = data1x
+        ' flag_error is only set on failure paths, so a match leaves err at 0.
+        If flag_error > 0 Then
+            rtn.err = flag_error
+            rtn.errstr = flag_errstr
         End If
 
         fs.Close()
         fs.Dispose()
 
-        Return nothing_structure
+        Return rtn
 
     End Function
 
