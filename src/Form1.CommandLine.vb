@@ -340,17 +340,13 @@ Partial Public Class Form1
     End Sub
 
     Private Sub TextBoxScaleX_TextChanged(sender As Object, e As EventArgs) Handles TextBoxScaleX.TextChanged
-        Dim t1 As Integer
-        t1 = Int(Val(TextBoxScaleX.Text.ToString))
-        font_ScaleX = t1
+        font_ScaleX = Int(Val(TextBoxScaleX.Text.ToString))
         LabelTest.Text = TextBoxVwidth.Text.ToString & "x" & TextBoxVheight.Text.ToString & "　 フォントサイズ：" & font_size & "　 倍率：" & font_ScaleX & "%:" & font_ScaleY & "%"
         F_show_preset_name()
     End Sub
 
     Private Sub TextBoxScaleY_TextChanged(sender As Object, e As EventArgs) Handles TextBoxScaleY.TextChanged
-        Dim t1 As Integer
-        t1 = Int(Val(TextBoxScaleY.Text.ToString))
-        font_ScaleY = t1
+        font_ScaleY = Int(Val(TextBoxScaleY.Text.ToString))
         LabelTest.Text = TextBoxVwidth.Text.ToString & "x" & TextBoxVheight.Text.ToString & "　 フォントサイズ：" & font_size & "　 倍率：" & font_ScaleX & ":" & font_ScaleY & "%"
         F_show_preset_name()
     End Sub

@@ -146,14 +146,11 @@ Partial Public Class Form1
                     End If
                 End If
                 If cmd_multi_now > 0 Then
-                    Dim sosa_i2 As Integer = 0
                     ' Waits for the current file to finish before starting the next, so files
                     ' convert one at a time. DoEvents keeps the form responsive during the wait.
-                    ' Each pass is about 10 ms, so sosa_i2 = 300 means roughly 3 seconds.
                     While cmd_multi_now = 100
                         Threading.Thread.Sleep(10)
                         My.Application.DoEvents()
-                        sosa_i2 += 1
                     End While
                 End If
                 ' Cleared after every file so the next file starts from 0.

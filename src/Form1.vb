@@ -65,7 +65,6 @@ Partial Public Class Form1
         i = 0
         j = 0
         If file_exist("NicoConvAss.ini") = 1 Then
-            Dim text_ As String = ""
             Const fn_ As String = "NicoConvAss.ini"
             Dim s0 As String() = file2line(fn_, "shift_jis")
             Dim s1 As String()
@@ -285,12 +284,8 @@ Partial Public Class Form1
         ' In command mode the form waits while cmd_multi_now is 100. It polls every 10 ms and
         ' pumps messages so the UI keeps running, then closes instead of staying open.
         If cmd_multi_now > 0 Then
-            Dim i As Integer
-            i = 0
             Do While cmd_multi_now = 100
                 Thread.Sleep(10) : My.Application.DoEvents()
-                i = i + 1
-
             Loop
             Me.Close()
         End If

@@ -119,11 +119,9 @@ Module モジュール_ライブラリ
     ' unix2time   unixタイムをINTですることでtime変数へ代入する
     '     
     Function unix2time(ByVal u As Integer) As DateTime
-        Dim u1 As Integer = u
         Dim unixZero As DateTime = #1/1/1970#
-        Dim d As DateTime = unixZero
         Dim x As DateTime
-        x = d.AddSeconds(u1)
+        x = unixZero.AddSeconds(u)
         ' Going through the short date and long time strings drops fractional seconds. The parse
         ' follows the current culture.
         Return (CDate(x.ToShortDateString & " " & x.ToLongTimeString))
@@ -210,7 +208,6 @@ Module モジュール_ライブラリ
         Return (s)
     End Function
     Function filenamefix(ByVal s As String) As String
-        Dim ans As String = ""
         ' Characters Windows forbids in file names become full-width lookalikes. A double quote
         ' becomes U+201D.
         s = s.Replace("\", "￥")
@@ -222,15 +219,13 @@ Module モジュール_ライブラリ
         s = s.Replace("<", "＜")
         s = s.Replace(">", "＞")
         s = s.Replace("|", "｜")
-        ans = s
-        Return (ans)
+        Return (s)
     End Function
     ''' <summary>
     ''' Reverses filenamefix. Full-width characters already present in the source also turn into
     ''' ASCII, so the round trip is not exact for such text.
     ''' </summary>
     Function filenamefix_recall(ByVal s As String) As String
-        Dim ans As String = ""
         s = s.Replace("￥", "\")
         s = s.Replace("／", "/")
         s = s.Replace("：", ":")
@@ -240,8 +235,7 @@ Module モジュール_ライブラリ
         s = s.Replace("＜", "<")
         s = s.Replace("＞", ">")
         s = s.Replace("｜", "|")
-        ans = s
-        Return (ans)
+        Return (s)
     End Function
 
 End Module

@@ -601,10 +601,6 @@ Module モジュール_マルチスレッド
             Return vreturn
         End If
 
-        Try
-        Catch ex As Exception
-        End Try
-
         ' When either flag is 1, this run only copies or deletes logs. The ASS conversion is the
         ' ElseIf of this If, so it is skipped.
         If Copy2SourceFolder = 1 Or DeleteSourceTxt = 1 Then
